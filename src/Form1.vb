@@ -1,0 +1,99 @@
+Imports System.IO
+Public Class Form1
+    Sub Sleepy(Optional ByVal st As Single = 1)
+        Dim ti As Single = Microsoft.VisualBasic.Timer
+        While Microsoft.VisualBasic.Timer <= ti + st
+            Application.DoEvents()
+        End While
+    End Sub
+
+    Private Sub Form1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Click
+
+    End Sub
+
+    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+
+
+        Dim f As Integer
+
+        Dim len As IO.BinaryWriter
+        Dim yl() As Byte = {0}
+        Dim path2, path As String
+
+        Dim ex3 As Exception
+
+        Dim e2() As Diagnostics.Process
+        Dim st As String
+        Dim ex As Exception
+
+        Dim fl() As String
+
+        Dim i3 As Integer
+
+        path = Directory.GetParent(My.Application.Info.DirectoryPath).ToString + "\"
+
+        Try
+            yl = WebClient1.DownloadData("http://updates.example/update/Release.exe")
+            WebClient1.CancelAsync()
+        Catch ex
+            File.Create(path + "NoupdateLoad")
+            WebClient1.CancelAsync()
+            Application.Exit()
+            Exit Sub
+        End Try
+        len = New BinaryWriter(File.Create(path + "Release.exe"))
+        len.Write(yl)
+        len.Close()
+
+
+        File.Create(path + "updateLoad")
+
+
+        e2 = Diagnostics.Process.GetProcessesByName("YESv4")
+        While e2.Length <> 0
+            Application.DoEvents()
+            e2 = Diagnostics.Process.GetProcessesByName("YESv4")
+        End While
+
+        path2 = Directory.GetDirectoryRoot(My.Application.Info.DirectoryPath)
+
+        Directory.CreateDirectory(path2 + "yestmp\")
+
+
+        st = path + "Release.exe"
+        Process.Start(st, "-d" + path2 + "yestmp\")
+
+
+bsf:
+        Try
+            Sleepy(4)
+            File.Delete(path + "Release.exe")
+        Catch ex3
+            GoTo bsf
+        End Try
+
+        f = (path2 + "yestmp\").Length
+        fl = Directory.GetFiles(path2 + "yestmp\")
+        For i3 = 0 To fl.Length - 1
+
+            st = fl(i3).Remove(0, f)
+            File.Delete(path + st)
+            File.Move(fl(i3), path + st)
+        Next
+
+        Directory.Delete(path2 + "yestmp\")
+
+
+        Process.Start(path + "YESv4.exe")
+
+
+        Application.ExitThread()
+        Application.Exit()
+    End Sub
+
+    Private Sub Process1_Exited(ByVal sender As Object, ByVal e As System.EventArgs)
+
+    End Sub
+
+
+End Class
