@@ -38,7 +38,7 @@ Public Class Form1
         Catch ex
             File.Create(path + "NoupdateLoad")
             WebClient1.CancelAsync()
-            Application.Exit()
+            End
             Exit Sub
         End Try
         len = New BinaryWriter(File.Create(path + "Release.exe"))
@@ -61,7 +61,7 @@ Public Class Form1
 
 
         st = path + "Release.exe"
-        Process.Start(st, "-d" + path2 + "yestmp\")
+        Process.Start(st, "-d" + path2 + "yestmp")
 
 
 bsf:
@@ -88,7 +88,7 @@ bsf:
 
 
         Application.ExitThread()
-        Application.Exit()
+        End
     End Sub
 
     Private Sub Process1_Exited(ByVal sender As Object, ByVal e As System.EventArgs)
