@@ -1,8 +1,8 @@
 Imports System.IO
 Public Class Form1
     Sub Sleepy(Optional ByVal st As Single = 1)
-        Dim ti As Single = Microsoft.VisualBasic.Timer
-        While Microsoft.VisualBasic.Timer <= ti + st
+        Dim ti As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
+        While ti.Elapsed.TotalSeconds <= st
             Application.DoEvents()
         End While
     End Sub
@@ -36,7 +36,7 @@ Public Class Form1
             yl = WebClient1.DownloadData("http://updates.example/update/Release.exe")
             WebClient1.CancelAsync()
         Catch ex
-            File.Create(path + "NoupdateLoad")
+            File.Create(path + "NoupdateLoad").Close()
             WebClient1.CancelAsync()
             End
             Exit Sub
@@ -46,7 +46,7 @@ Public Class Form1
         len.Close()
 
 
-        File.Create(path + "updateLoad")
+        File.Create(path + "updateLoad").Close()
 
 
         e2 = Diagnostics.Process.GetProcessesByName("YESv4")
