@@ -16,8 +16,8 @@ Public Class Form1
 
         Dim f As Integer
 
-        Dim len As IO.BinaryWriter
-        Dim yl() As Byte = {0}
+        Dim writer As IO.BinaryWriter
+        Dim data() As Byte = {0}
         Dim path2, path As String
 
         Dim ex3 As Exception
@@ -33,7 +33,7 @@ Public Class Form1
         path = Directory.GetParent(My.Application.Info.DirectoryPath).ToString + "\"
 
         Try
-            yl = WebClient1.DownloadData("http://updates.example/update/Release.exe")
+            data = WebClient1.DownloadData("http://updates.example/update/Release.exe")
             WebClient1.CancelAsync()
         Catch ex
             File.Create(path + "NoupdateLoad").Close()
@@ -41,9 +41,9 @@ Public Class Form1
             End
             Exit Sub
         End Try
-        len = New BinaryWriter(File.Create(path + "Release.exe"))
-        len.Write(yl)
-        len.Close()
+        writer = New BinaryWriter(File.Create(path + "Release.exe"))
+        writer.Write(data)
+        writer.Close()
 
 
         File.Create(path + "updateLoad").Close()
