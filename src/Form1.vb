@@ -64,12 +64,12 @@ Public Class Form1
         Process.Start(st, "-d" + path2 + "yestmp")
 
 
-bsf:
+deleteRelease:
         Try
             Sleepy(4)
             File.Delete(path + "Release.exe")
         Catch ex3
-            GoTo bsf
+            GoTo deleteRelease
         End Try
 
         f = (path2 + "yestmp\").Length
