@@ -1,8 +1,8 @@
 Imports System.IO
 Public Class Form1
     Sub Sleepy(Optional ByVal st As Single = 1)
-        Dim ti As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
-        While ti.Elapsed.TotalSeconds <= st
+        Dim watch As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
+        While watch.Elapsed.TotalSeconds <= st
             Application.DoEvents()
         End While
     End Sub
